@@ -1,0 +1,71 @@
+Imports System.Runtime.InteropServices
+Imports Autodesk.AutoCAD.Runtime
+Imports Autodesk.AutoCAD.ApplicationServices
+
+
+Namespace ColorInterop
+''' <summary>
+''' Entry points are decorated C++ names exported by accore.dll, so each must match the export
+''' exactly. A wrong name fails with EntryPointNotFoundException only when that function is first
+''' called, not when the add-in loads.
+''' </summary>
+Module NativeColors
+
+
+
+    'AcColorSettings get/set
+    <DllImport("accore.dll", EntryPoint:="?acedGetCurrentColors@@YA_NPEAUAcColorSettings@@@Z", CallingConvention:=CallingConvention.Cdecl)>
+    Public Function GetCurrentColors(ByRef p0 As OsnapzBG.ExtApp.AcColorSettings) As Integer
+    End Function
+
+
+
+    ''' <summary>
+    ''' Each ByRef argument passes the address of its structure, so every structure's layout must
+    ''' match the native one exactly. The Ex, Ex2 and Ex3 forms each add one more structure and
+    ''' handle all of them in a single call.
+    ''' </summary>
+    <DllImport("accore.dll", EntryPoint:="?acedGetCurrentColorsEx@@YA_NPEAUAcColorSettings@@PEAUAcColorSettingsEx@@@Z", CallingConvention:=CallingConvention.Cdecl)>
+    Public Function GetCurrentColorsEx(ByRef p0 As OsnapzBG.ExtApp.AcColorSettings, ByRef p1 As OsnapzBG.ExtApp.AcColorSettingsEx) As Integer
+    End Function
+
+
+
+    <DllImport("accore.dll", EntryPoint:="?acedGetCurrentColorsEx2@@YA_NPEAUAcColorSettings@@PEAUAcColorSettingsEx@@PEAUAcColorSettingsEx2@@@Z", CallingConvention:=CallingConvention.Cdecl)>
+    Public Function GetCurrentColorsEx2(ByRef p0 As OsnapzBG.ExtApp.AcColorSettings, ByRef p1 As OsnapzBG.ExtApp.AcColorSettingsEx, ByRef p2 As OsnapzBG.ExtApp.AcColorSettingsEx2) As Integer
+    End Function
+
+
+    <DllImport("accore.dll", EntryPoint:="?acedGetCurrentColorsEx3@@YA_NPEAUAcColorSettings@@PEAUAcColorSettingsEx@@PEAUAcColorSettingsEx2@@PEAUAcColorSettingsEx3@@@Z", CallingConvention:=CallingConvention.Cdecl)>
+    Public Function GetCurrentColorsEx3(ByRef p0 As OsnapzBG.ExtApp.AcColorSettings, ByRef p1 As OsnapzBG.ExtApp.AcColorSettingsEx, ByRef p2 As OsnapzBG.ExtApp.AcColorSettingsEx2,
+                 ByRef p3 As OsnapzBG.ExtApp.AcColorSettingsEx3) As Integer
+    End Function
+
+
+    ''' <summary>
+    ''' The setters read every field of the structures passed in. Fill them from the matching getter
+    ''' first, so that fields not meant to change keep the editor's current values.
+    ''' </summary>
+    <DllImport("accore.dll", EntryPoint:="?acedSetCurrentColors@@YA_NPEAUAcColorSettings@@@Z", CallingConvention:=CallingConvention.Cdecl)>
+    Public Function SetCurrentColors(ByRef p0 As OsnapzBG.ExtApp.AcColorSettings) As Integer
+    End Function
+
+
+    <DllImport("accore.dll", EntryPoint:="?acedSetCurrentColorsEx@@YA_NPEAUAcColorSettings@@PEAUAcColorSettingsEx@@@Z", CallingConvention:=CallingConvention.Cdecl)>
+    Public Function SetCurrentColorsEx(ByRef p0 As OsnapzBG.ExtApp.AcColorSettings, ByRef p1 As OsnapzBG.ExtApp.AcColorSettingsEx) As Integer
+    End Function
+
+
+    <DllImport("accore.dll", EntryPoint:="?acedSetCurrentColorsEx2@@YA_NPEAUAcColorSettings@@PEAUAcColorSettingsEx@@PEAUAcColorSettingsEx2@@@Z", CallingConvention:=CallingConvention.Cdecl)>
+    Public Function SetCurrentColorsEx2(ByRef p0 As OsnapzBG.ExtApp.AcColorSettings, ByRef p1 As OsnapzBG.ExtApp.AcColorSettingsEx, ByRef p2 As OsnapzBG.ExtApp.AcColorSettingsEx2) As Integer
+    End Function
+
+
+    <DllImport("accore.dll", EntryPoint:="?acedSetCurrentColorsEx3@@YA_NPEAUAcColorSettings@@PEAUAcColorSettingsEx@@PEAUAcColorSettingsEx2@@PEAUAcColorSettingsEx3@@@Z", CallingConvention:=CallingConvention.Cdecl)>
+    Public Function SetCurrentColorsEx3(ByRef p0 As OsnapzBG.ExtApp.AcColorSettings, ByRef p1 As OsnapzBG.ExtApp.AcColorSettingsEx, ByRef p2 As OsnapzBG.ExtApp.AcColorSettingsEx2,
+                ByRef p3 As OsnapzBG.ExtApp.AcColorSettingsEx3) As Integer
+    End Function
+
+
+End Module
+End Namespace
