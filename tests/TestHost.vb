@@ -2,9 +2,19 @@
 
 ''' <summary>
 ''' Plays the host's part for the tests: the stand-in host is process-wide, so the add-in is
-''' shared, and every test deletes the colour sets it saved.
+''' started once, and every test deletes the colour sets it saved.
 ''' </summary>
 Module TestHost
+    Private started As Boolean
+
+    Sub Start()
+        If Not started Then
+            started = True
+            CType(New ExtApp(), IExtensionApplication).Initialize()
+            Core.Application.DocumentManager.MdiActiveDocument = New Document()
+        End If
+    End Sub
+
     ''' <summary>The four fields saved and applied in the non-plus mode, by their saved names.</summary>
     Function NonPlusNames() As String()
         Return {StringTable.GetString31(), StringTable.GetString32(), StringTable.GetString33(), StringTable.GetString34()}

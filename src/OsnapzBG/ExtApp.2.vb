@@ -6,6 +6,17 @@ Imports Strings
 
 Namespace OsnapzBG
 Partial Public Class ExtApp
+    Implements IExtensionApplication
+
+    ''' <summary>
+    ''' The host creates this class and calls Initialize once when it loads the add-in.
+    ''' </summary>
+    Public Sub Initialize() Implements IExtensionApplication.Initialize
+        RegisterEvents()
+    End Sub
+
+    Public Sub Terminate() Implements IExtensionApplication.Terminate
+    End Sub
 
     ''' <summary>
     ''' Each call adds another subscription, so calling this twice runs updatecolors twice per
