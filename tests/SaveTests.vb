@@ -4,7 +4,7 @@ Public Class SaveTests
         SetLiveColors(1000)
         Try
             ExtApp.SetOsnapzColors1_Command()
-            Using key = Registry.CurrentUser.OpenSubKey(KeyName().Substring(KeyName().IndexOf("\"c) + 1))
+            Using key = Registry.CurrentUser.OpenSubKey(SubKeyName())
                 Assert.Equal(NonPlusNames().Select(Function(n) n & "1").OrderBy(Function(n) n), key.GetValueNames().OrderBy(Function(n) n))
                 For Each name In NonPlusNames()
                     Assert.Equal(LiveValue(name).ToString(), key.GetValue(name & "1"))

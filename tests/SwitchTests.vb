@@ -15,6 +15,14 @@ Public Class SwitchTests
         Core.Application.RaiseIdle()
     End Sub
 
+    ''' <summary>Switches to colorSet and idles once; returns what the command line got.</summary>
+    Private Shared Function SwitchAndIdle(colorSet As Integer) As String
+        Return CommandLine(Sub()
+                               Switch(colorSet)
+                               Idle()
+                           End Sub)
+    End Function
+
     ''' <summary>Saves set colorSet with the four non-plus colours first, first + 1, and so on.</summary>
     Private Shared Sub SaveSet(colorSet As Integer, first As Integer)
         Dim names = NonPlusNames()
@@ -56,10 +64,7 @@ Public Class SwitchTests
     Sub ADrawingBecomingCurrentReappliesTheCurrentSetWhenOneIsActive()
         SaveSet(3, 700)
         Try
-            CommandLine(Sub()
-                            Switch(3)
-                            Idle()
-                        End Sub)
+            SwitchAndIdle(3)
             SetLiveColors(0)
             Dim before = LiveColors()
             CommandLine(Sub() Core.Application.DocumentManager.MdiActiveDocument = Nothing)
@@ -82,10 +87,7 @@ Public Class SwitchTests
         Dim before = names.Select(Function(n) LiveValue(n)).ToArray()
         SaveValue(names(0), 5, "900")
         Try
-            CommandLine(Sub()
-                            Switch(5)
-                            Idle()
-                        End Sub)
+            SwitchAndIdle(5)
             Assert.Equal("900", LiveValue(names(0)).ToString())
             For i = 1 To names.Length - 1
                 Assert.Equal(before(i), LiveValue(names(i)))
@@ -102,10 +104,7 @@ Public Class SwitchTests
             SaveValue(name, 4, LiveValue(name).ToString())
         Next
         Try
-            Assert.Equal(0, Redraws(CommandLine(Sub()
-                                                    Switch(4)
-                                                    Idle()
-                                                End Sub)))
+            Assert.Equal(0, Redraws(SwitchAndIdle(4)))
         Finally
             DeleteSavedSets()
         End Try
@@ -117,10 +116,7 @@ Public Class SwitchTests
         SaveSet(2, 300)
         Core.Application.SetSystemVariable(StringTable.GetString39(), 1)
         Try
-            Dim output = CommandLine(Sub()
-                                         Switch(2)
-                                         Idle()
-                                     End Sub)
+            Dim output = SwitchAndIdle(2)
             AssertLiveSet(300)
             Assert.Equal(0, Redraws(output))
         Finally

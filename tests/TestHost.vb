@@ -11,7 +11,11 @@ Module TestHost
         If Not started Then
             started = True
             CType(New ExtApp(), IExtensionApplication).Initialize()
-            Core.Application.DocumentManager.MdiActiveDocument = New Document()
+            ' Idles once, so that a redraw queued for a set saved before the tests is sent now.
+            CommandLine(Sub()
+                            Core.Application.DocumentManager.MdiActiveDocument = New Document()
+                            Core.Application.RaiseIdle()
+                        End Sub)
         End If
     End Sub
 
@@ -32,9 +36,14 @@ Module TestHost
         Registry.SetValue(KeyName(), savedName & colorSet, value)
     End Sub
 
-    Sub DeleteSavedSets()
+    ''' <summary>The key below HKEY_CURRENT_USER, without the hive that KeyName starts with.</summary>
+    Function SubKeyName() As String
         Dim name = KeyName()
-        Registry.CurrentUser.DeleteSubKeyTree(name.Substring(name.IndexOf("\"c) + 1), False)
+        Return name.Substring(name.IndexOf("\"c) + 1)
+    End Function
+
+    Sub DeleteSavedSets()
+        Registry.CurrentUser.DeleteSubKeyTree(SubKeyName(), False)
     End Sub
 
     Function LiveColors() As ExtApp.AcColorSettings
