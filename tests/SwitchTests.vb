@@ -69,10 +69,7 @@ Public Class SwitchTests
             Dim before = LiveColors()
             CommandLine(Sub() Core.Application.DocumentManager.MdiActiveDocument = Nothing)
             Assert.Equal(before, LiveColors())
-            CommandLine(Sub()
-                            Core.Application.DocumentManager.MdiActiveDocument = New Document()
-                            Idle()
-                        End Sub)
+            NewDocumentAndIdle()
             AssertLiveSet(700)
         Finally
             DeleteSavedSets()

@@ -12,12 +12,17 @@ Module TestHost
             started = True
             CType(New ExtApp(), IExtensionApplication).Initialize()
             ' Idles once, so that a redraw queued for a set saved before the tests is sent now.
-            CommandLine(Sub()
-                            Core.Application.DocumentManager.MdiActiveDocument = New Document()
-                            Core.Application.RaiseIdle()
-                        End Sub)
+            NewDocumentAndIdle()
         End If
     End Sub
+
+    ''' <summary>Makes a new document current and idles once; returns what the command line got.</summary>
+    Function NewDocumentAndIdle() As String
+        Return CommandLine(Sub()
+                               Core.Application.DocumentManager.MdiActiveDocument = New Document()
+                               Core.Application.RaiseIdle()
+                           End Sub)
+    End Function
 
     ''' <summary>The four fields saved and applied in the non-plus mode, by their saved names.</summary>
     Function NonPlusNames() As String()

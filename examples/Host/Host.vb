@@ -11,9 +11,9 @@ Module Host
         CType(Activator.CreateInstance(start), IExtensionApplication).Initialize()
         Core.Application.DocumentManager.MdiActiveDocument = New Document()
 
-        Dim commands = From t In addIn, m In t.GetMethods()
+        Dim commands = (From t In addIn, m In t.GetMethods()
                        From a As CommandMethodAttribute In m.GetCustomAttributes(GetType(CommandMethodAttribute), False)
-                       Select a.GlobalName, Method = m
+                       Select a.GlobalName, Method = m).ToList()
 
         Do
             Console.Write("Command: ")
