@@ -24,9 +24,9 @@ Public Class SaveTests
     End Sub
 
     <Fact>
-    Sub ValidCadVersionAcceptsReleasesUpToTheGivenOne()
-        Assert.True(WithAcadVer("25.1s (LMS Tech)", Function() ExtApp.ValidCadVersion(25.1)))
-        Assert.False(WithAcadVer("25.2s (LMS Tech)", Function() ExtApp.ValidCadVersion(25.1)))
-        Assert.False(WithAcadVer("R.25", Function() ExtApp.ValidCadVersion(25.1)))
+    Sub ValidCadVersionAcceptsReleasesFromTheGivenOne()
+        Assert.True(WithAcadVer("24.0s (LMS Tech)", Function() ExtApp.ValidCadVersion(24.0)))
+        Assert.False(WithAcadVer("23.1s (LMS Tech)", Function() ExtApp.ValidCadVersion(24.0)))
+        Assert.False(WithAcadVer("R.25", Function() ExtApp.ValidCadVersion(24.0)))
     End Sub
 End Class

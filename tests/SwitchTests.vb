@@ -69,6 +69,9 @@ Public Class SwitchTests
             Dim before = LiveColors()
             CommandLine(Sub() Core.Application.DocumentManager.MdiActiveDocument = Nothing)
             Assert.Equal(before, LiveColors())
+            ' With no drawing open, switching only picks the set that the next current one gets.
+            SwitchAndIdle(3)
+            Assert.Equal(before, LiveColors())
             NewDocumentAndIdle()
             AssertLiveSet(700)
         Finally

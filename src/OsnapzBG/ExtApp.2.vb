@@ -39,12 +39,13 @@ Partial Public Class ExtApp
 
     ''' <summary>
     ''' e.Name is upper-cased before the comparison, so it only matches if GetString21 is held in
-    ''' upper case. Only AutoCAD runtime exceptions are caught here; any other exception from
-    ''' updatecolors leaves this handler.
+    ''' upper case. With no active document nothing is applied; docColDocCur applies the set when
+    ''' one becomes current. Only AutoCAD runtime exceptions are caught here; any other exception
+    ''' from updatecolors leaves this handler.
     ''' </summary>
     Public Shared Sub AppSysVarChanged(sender As Object, e As SystemVariableChangedEventArgs)
         Try
-            If e.Name.ToUpper().Equals(StringTable.GetString21()) Then
+            If e.Name.ToUpper().Equals(StringTable.GetString21()) AndAlso Core.Application.DocumentManager.MdiActiveDocument IsNot Nothing Then
                 updatecolors()
             End If
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
@@ -301,18 +302,18 @@ Partial Public Class ExtApp
     End Function
 
     ''' <summary>
-    ''' True only when the first four characters of acadver parse as a number no greater than
-    ''' maxversion; e.g. "24.3" against 25.1 gives True. A Nothing value or unparsable text gives
+    ''' True only when the first four characters of acadver parse as a number no less than
+    ''' minversion; e.g. "24.3" against 24.0 gives True. A Nothing value or unparsable text gives
     ''' False. A string shorter than four characters throws ArgumentOutOfRangeException.
     ''' </summary>
-    Public Shared Function ValidCadVersion(maxversion As Double) As Boolean
+    Public Shared Function ValidCadVersion(minversion As Double) As Boolean
         Dim retVal As Boolean = False
         Dim ver As Object = Application.GetSystemVariable("acadver")
         If ver IsNot Nothing Then
             Dim str As String = ver.ToString
             Dim varD As Double
             If Double.TryParse(str.Substring(0, 4), varD) Then
-                If varD <= maxversion Then retVal = True
+                If varD >= minversion Then retVal = True
             End If
         End If
         Return retVal
@@ -342,7 +343,7 @@ Partial Public Class ExtApp
     ''' updatecolors parses them back with Val.
     ''' </summary>
     Private Shared Sub SetOsnapzColors(bkgd As Integer)
-        If Not ValidCadVersion(25.1) Then
+        If Not ValidCadVersion(24.0) Then
             System.Windows.Forms.MessageBox.Show("This option is only for AutoCAD version 2021 and higher", "Unavailable", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Information)
             Exit Sub
         End If
