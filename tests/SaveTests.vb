@@ -1,6 +1,7 @@
 Public Class SaveTests
     <Fact>
     Sub SetOsnapzColors1SavesTheFourNonPlusFieldsOfTheLiveColours()
+        DeleteSavedSets()
         SetLiveColors(1000)
         Try
             ExtApp.SetOsnapzColors1_Command()
