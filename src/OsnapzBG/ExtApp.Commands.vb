@@ -109,7 +109,6 @@ Partial Public Class ExtApp
 
                 'registry hive to check
                 Dim hkcu As String = StringTable.GetString28()
-                Dim counter As Integer = 0
                 Dim changed As Boolean = False
                 Dim cleanName, s As String
                 Dim mAcadVer As String = thisAcadVer()
@@ -203,7 +202,6 @@ Partial Public Class ExtApp
                                 End If
                             End If
                         End If
-                        counter += 1
                     Next
                     ni += 1
                 Next
@@ -423,7 +421,6 @@ Partial Public Class ExtApp
                             My.Computer.Registry.SetValue(StringTable.GetString35() & hkcu & StringTable.GetString36() & mAcadVer, s & bkgd.ToString(), uintValue.ToString())
                         End If
                     End If
-1:
                 Next
                 ' Advances for empty lists too, keeping 0 to 3 matched to c1 to c4.
                 ni += 1
