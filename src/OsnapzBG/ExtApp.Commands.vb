@@ -77,7 +77,7 @@ Partial Public Class ExtApp
     ''' applied unless at least one value differs.
     ''' </summary>
     Public Shared Sub updatecolors()
-        Dim dark As Boolean
+        Dim plus As Boolean
         Dim theme As Integer
         Dim c1 As AcColorSettings
         Dim c2 As AcColorSettingsEx
@@ -86,8 +86,8 @@ Partial Public Class ExtApp
 
         Using Core.Application.DocumentManager.MdiActiveDocument.Database.TransactionManager.StartTransaction()
             Try
-                dark = ColorSchemeDetector.A()
-                If Not dark Then
+                plus = ColorSchemeDetector.A()
+                If Not plus Then
                     Core.Application.DocumentManager.MdiActiveDocument.Editor.WriteMessage(StringTable.GetString26())
                 Else
                     Core.Application.DocumentManager.MdiActiveDocument.Editor.WriteMessage(StringTable.GetString27())
@@ -101,7 +101,7 @@ Partial Public Class ExtApp
 
                 ' When the result is False, only AcColorSettings is scanned, and only its four
                 ' fields named by GetString31 to GetString34 are looked up below.
-                If Not dark Then
+                If Not plus Then
                     m2 = {}
                     m3 = {}
                     m4 = {}
@@ -132,7 +132,7 @@ Partial Public Class ExtApp
                         End If
 
                         regValue = Nothing
-                        If Not dark Then
+                        If Not plus Then
                             If cleanName = StringTable.GetString31() OrElse cleanName = StringTable.GetString32() OrElse cleanName = StringTable.GetString33() OrElse cleanName = StringTable.GetString34() Then
                                 ' Registry.GetValue returns Nothing when the key path does not
                                 ' exist, and the supplied default when only the value name is
@@ -359,9 +359,9 @@ Partial Public Class ExtApp
             'Get current AutoCAD version
             Dim mAcadVer As String = thisAcadVer()
 
-            Dim mdark = ColorSchemeDetector.A()
+            Dim plus = ColorSchemeDetector.A()
 
-            If Not mdark Then
+            If Not plus Then
                 m2 = {}
                 m3 = {}
                 m4 = {}
@@ -388,7 +388,7 @@ Partial Public Class ExtApp
                     ' When the result is False, every field except the four named by GetString31
                     ' to GetString34 gets the GetString44 marker and is skipped below. This
                     ' matches the fields updatecolors reads in that case.
-                    If Not mdark AndAlso s <> StringTable.GetString31() AndAlso s <> StringTable.GetString32() AndAlso s <> StringTable.GetString33() AndAlso s <> StringTable.GetString34() Then
+                    If Not plus AndAlso s <> StringTable.GetString31() AndAlso s <> StringTable.GetString32() AndAlso s <> StringTable.GetString33() AndAlso s <> StringTable.GetString34() Then
                         s = StringTable.GetString44()
                     End If
 
