@@ -119,10 +119,10 @@ Partial Public Class ExtApp
                 ' Index of the structure being scanned: 0 to 3 for c1 to c4. It advances after
                 ' every list, including empty ones, so it stays matched to its structure when m2
                 ' to m4 are emptied.
-                Dim ni As Integer = 0
+                Dim structureIndex As Integer = 0
 
-                For Each f1 In {m1, m2, m3, m4}
-                    For Each f As FieldInfo In f1
+                For Each fields In {m1, m2, m3, m4}
+                    For Each f As FieldInfo In fields
                         s = f.Name
                         cleanName = s
                         If s Like StringTable.GetString29() Then
@@ -146,11 +146,11 @@ Partial Public Class ExtApp
                         If regValue IsNot Nothing Then
                             If cleanName.Contains(StringTable.GetString38()) Then
                                 Dim curInt As Integer
-                                If ni = 0 Then
+                                If structureIndex = 0 Then
                                     curInt = CInt(f.GetValue(c1))
-                                ElseIf ni = 1 Then
+                                ElseIf structureIndex = 1 Then
                                     curInt = CInt(f.GetValue(c2))
-                                ElseIf ni = 2 Then
+                                ElseIf structureIndex = 2 Then
                                     curInt = CInt(f.GetValue(c3))
                                 Else
                                     curInt = CInt(f.GetValue(c4))
@@ -161,13 +161,13 @@ Partial Public Class ExtApp
                                 Dim newInt As Integer = CInt(Val(My.Computer.Registry.GetValue(StringTable.GetString35() & hkcu & StringTable.GetString36() & mAcadVer, cleanName & theme.ToString(), curInt.ToString())))
                                 If newInt <> curInt Then
                                     changed = True
-                                    If ni = 0 Then
+                                    If structureIndex = 0 Then
                                         ' s, not cleanName, is passed, because SetFieldValue looks
                                         ' the field up by its full declared name.
                                         c1 = SetFieldValue(c1, s, newInt)
-                                    ElseIf ni = 1 Then
+                                    ElseIf structureIndex = 1 Then
                                         c2 = SetFieldValue(c2, s, newInt)
-                                    ElseIf ni = 2 Then
+                                    ElseIf structureIndex = 2 Then
                                         c3 = SetFieldValue(c3, s, newInt)
                                     Else
                                         c4 = SetFieldValue(c4, s, newInt)
@@ -175,11 +175,11 @@ Partial Public Class ExtApp
                                 End If
                             Else
                                 Dim curUInt As UInteger
-                                If ni = 0 Then
+                                If structureIndex = 0 Then
                                     curUInt = CUInt(f.GetValue(c1))
-                                ElseIf ni = 1 Then
+                                ElseIf structureIndex = 1 Then
                                     curUInt = CUInt(f.GetValue(c2))
-                                ElseIf ni = 2 Then
+                                ElseIf structureIndex = 2 Then
                                     curUInt = CUInt(f.GetValue(c3))
                                 Else
                                     curUInt = CUInt(f.GetValue(c4))
@@ -190,11 +190,11 @@ Partial Public Class ExtApp
                                 Dim newUInt As UInteger = CUInt(Val(My.Computer.Registry.GetValue(StringTable.GetString35() & hkcu & StringTable.GetString36() & mAcadVer, cleanName & theme.ToString(), curUInt.ToString())))
                                 If newUInt <> curUInt Then
                                     changed = True
-                                    If ni = 0 Then
+                                    If structureIndex = 0 Then
                                         c1 = SetFieldValue(c1, s, newUInt)
-                                    ElseIf ni = 1 Then
+                                    ElseIf structureIndex = 1 Then
                                         c2 = SetFieldValue(c2, s, newUInt)
-                                    ElseIf ni = 2 Then
+                                    ElseIf structureIndex = 2 Then
                                         c3 = SetFieldValue(c3, s, newUInt)
                                     Else
                                         c4 = SetFieldValue(c4, s, newUInt)
@@ -203,7 +203,7 @@ Partial Public Class ExtApp
                             End If
                         End If
                     Next
-                    ni += 1
+                    structureIndex += 1
                 Next
 
                 If changed Then
@@ -373,10 +373,10 @@ Partial Public Class ExtApp
             'Get current colors
             NativeColors.GetCurrentColorsEx3(c1, c2, c3, c4)
 
-            Dim ni = 0
+            Dim structureIndex = 0
             'Index of the settings structure
-            For Each f1 In {m1, m2, m3, m4}
-                For Each f As FieldInfo In f1
+            For Each fields In {m1, m2, m3, m4}
+                For Each f As FieldInfo In fields
                     'Get current Name and CleanName
                     Dim s = f.Name
                     If s Like StringTable.GetString29() Then
@@ -395,11 +395,11 @@ Partial Public Class ExtApp
                     If s <> StringTable.GetString44() Then
                         If s.Contains(StringTable.GetString38()) Then
                             Dim intValue As Integer
-                            If ni = 0 Then
+                            If structureIndex = 0 Then
                                 intValue = CInt(f.GetValue(c1))
-                            ElseIf ni = 1 Then
+                            ElseIf structureIndex = 1 Then
                                 intValue = CInt(f.GetValue(c2))
-                            ElseIf ni = 2 Then
+                            ElseIf structureIndex = 2 Then
                                 intValue = CInt(f.GetValue(c3))
                             Else
                                 intValue = CInt(f.GetValue(c4))
@@ -409,11 +409,11 @@ Partial Public Class ExtApp
                             My.Computer.Registry.SetValue(StringTable.GetString35() & hkcu & StringTable.GetString36() & mAcadVer, s & bkgd.ToString(), intValue.ToString())
                         Else
                             Dim uintValue As UInteger
-                            If ni = 0 Then
+                            If structureIndex = 0 Then
                                 uintValue = CUInt(f.GetValue(c1))
-                            ElseIf ni = 1 Then
+                            ElseIf structureIndex = 1 Then
                                 uintValue = CUInt(f.GetValue(c2))
-                            ElseIf ni = 2 Then
+                            ElseIf structureIndex = 2 Then
                                 uintValue = CUInt(f.GetValue(c3))
                             Else
                                 uintValue = CUInt(f.GetValue(c4))
@@ -423,7 +423,7 @@ Partial Public Class ExtApp
                     End If
                 Next
                 ' Advances for empty lists too, keeping 0 to 3 matched to c1 to c4.
-                ni += 1
+                structureIndex += 1
             Next
 
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
