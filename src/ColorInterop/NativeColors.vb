@@ -15,7 +15,7 @@ Module NativeColors
 
     'AcColorSettings get/set
     <DllImport("accore.dll", EntryPoint:="?acedGetCurrentColors@@YA_NPEAUAcColorSettings@@@Z", CallingConvention:=CallingConvention.Cdecl)>
-    Public Function GetCurrentColors(ByRef p0 As OsnapzBG.ExtApp.AcColorSettings) As <MarshalAs(UnmanagedType.U1)> Boolean
+    Public Function GetCurrentColors(ByRef settings As OsnapzBG.ExtApp.AcColorSettings) As <MarshalAs(UnmanagedType.U1)> Boolean
     End Function
 
 
@@ -26,19 +26,19 @@ Module NativeColors
     ''' handle all of them in a single call.
     ''' </summary>
     <DllImport("accore.dll", EntryPoint:="?acedGetCurrentColorsEx@@YA_NPEAUAcColorSettings@@PEAUAcColorSettingsEx@@@Z", CallingConvention:=CallingConvention.Cdecl)>
-    Public Function GetCurrentColorsEx(ByRef p0 As OsnapzBG.ExtApp.AcColorSettings, ByRef p1 As OsnapzBG.ExtApp.AcColorSettingsEx) As <MarshalAs(UnmanagedType.U1)> Boolean
+    Public Function GetCurrentColorsEx(ByRef settings As OsnapzBG.ExtApp.AcColorSettings, ByRef settingsEx As OsnapzBG.ExtApp.AcColorSettingsEx) As <MarshalAs(UnmanagedType.U1)> Boolean
     End Function
 
 
 
     <DllImport("accore.dll", EntryPoint:="?acedGetCurrentColorsEx2@@YA_NPEAUAcColorSettings@@PEAUAcColorSettingsEx@@PEAUAcColorSettingsEx2@@@Z", CallingConvention:=CallingConvention.Cdecl)>
-    Public Function GetCurrentColorsEx2(ByRef p0 As OsnapzBG.ExtApp.AcColorSettings, ByRef p1 As OsnapzBG.ExtApp.AcColorSettingsEx, ByRef p2 As OsnapzBG.ExtApp.AcColorSettingsEx2) As <MarshalAs(UnmanagedType.U1)> Boolean
+    Public Function GetCurrentColorsEx2(ByRef settings As OsnapzBG.ExtApp.AcColorSettings, ByRef settingsEx As OsnapzBG.ExtApp.AcColorSettingsEx, ByRef settingsEx2 As OsnapzBG.ExtApp.AcColorSettingsEx2) As <MarshalAs(UnmanagedType.U1)> Boolean
     End Function
 
 
     <DllImport("accore.dll", EntryPoint:="?acedGetCurrentColorsEx3@@YA_NPEAUAcColorSettings@@PEAUAcColorSettingsEx@@PEAUAcColorSettingsEx2@@PEAUAcColorSettingsEx3@@@Z", CallingConvention:=CallingConvention.Cdecl)>
-    Public Function GetCurrentColorsEx3(ByRef p0 As OsnapzBG.ExtApp.AcColorSettings, ByRef p1 As OsnapzBG.ExtApp.AcColorSettingsEx, ByRef p2 As OsnapzBG.ExtApp.AcColorSettingsEx2,
-                 ByRef p3 As OsnapzBG.ExtApp.AcColorSettingsEx3) As <MarshalAs(UnmanagedType.U1)> Boolean
+    Public Function GetCurrentColorsEx3(ByRef settings As OsnapzBG.ExtApp.AcColorSettings, ByRef settingsEx As OsnapzBG.ExtApp.AcColorSettingsEx, ByRef settingsEx2 As OsnapzBG.ExtApp.AcColorSettingsEx2,
+                 ByRef settingsEx3 As OsnapzBG.ExtApp.AcColorSettingsEx3) As <MarshalAs(UnmanagedType.U1)> Boolean
     End Function
 
 
@@ -47,23 +47,23 @@ Module NativeColors
     ''' first, so that fields not meant to change keep the editor's current values.
     ''' </summary>
     <DllImport("accore.dll", EntryPoint:="?acedSetCurrentColors@@YA_NPEAUAcColorSettings@@@Z", CallingConvention:=CallingConvention.Cdecl)>
-    Public Function SetCurrentColors(ByRef p0 As OsnapzBG.ExtApp.AcColorSettings) As <MarshalAs(UnmanagedType.U1)> Boolean
+    Public Function SetCurrentColors(ByRef settings As OsnapzBG.ExtApp.AcColorSettings) As <MarshalAs(UnmanagedType.U1)> Boolean
     End Function
 
 
     <DllImport("accore.dll", EntryPoint:="?acedSetCurrentColorsEx@@YA_NPEAUAcColorSettings@@PEAUAcColorSettingsEx@@@Z", CallingConvention:=CallingConvention.Cdecl)>
-    Public Function SetCurrentColorsEx(ByRef p0 As OsnapzBG.ExtApp.AcColorSettings, ByRef p1 As OsnapzBG.ExtApp.AcColorSettingsEx) As <MarshalAs(UnmanagedType.U1)> Boolean
+    Public Function SetCurrentColorsEx(ByRef settings As OsnapzBG.ExtApp.AcColorSettings, ByRef settingsEx As OsnapzBG.ExtApp.AcColorSettingsEx) As <MarshalAs(UnmanagedType.U1)> Boolean
     End Function
 
 
     <DllImport("accore.dll", EntryPoint:="?acedSetCurrentColorsEx2@@YA_NPEAUAcColorSettings@@PEAUAcColorSettingsEx@@PEAUAcColorSettingsEx2@@@Z", CallingConvention:=CallingConvention.Cdecl)>
-    Public Function SetCurrentColorsEx2(ByRef p0 As OsnapzBG.ExtApp.AcColorSettings, ByRef p1 As OsnapzBG.ExtApp.AcColorSettingsEx, ByRef p2 As OsnapzBG.ExtApp.AcColorSettingsEx2) As <MarshalAs(UnmanagedType.U1)> Boolean
+    Public Function SetCurrentColorsEx2(ByRef settings As OsnapzBG.ExtApp.AcColorSettings, ByRef settingsEx As OsnapzBG.ExtApp.AcColorSettingsEx, ByRef settingsEx2 As OsnapzBG.ExtApp.AcColorSettingsEx2) As <MarshalAs(UnmanagedType.U1)> Boolean
     End Function
 
 
     <DllImport("accore.dll", EntryPoint:="?acedSetCurrentColorsEx3@@YA_NPEAUAcColorSettings@@PEAUAcColorSettingsEx@@PEAUAcColorSettingsEx2@@PEAUAcColorSettingsEx3@@@Z", CallingConvention:=CallingConvention.Cdecl)>
-    Public Function SetCurrentColorsEx3(ByRef p0 As OsnapzBG.ExtApp.AcColorSettings, ByRef p1 As OsnapzBG.ExtApp.AcColorSettingsEx, ByRef p2 As OsnapzBG.ExtApp.AcColorSettingsEx2,
-                ByRef p3 As OsnapzBG.ExtApp.AcColorSettingsEx3) As <MarshalAs(UnmanagedType.U1)> Boolean
+    Public Function SetCurrentColorsEx3(ByRef settings As OsnapzBG.ExtApp.AcColorSettings, ByRef settingsEx As OsnapzBG.ExtApp.AcColorSettingsEx, ByRef settingsEx2 As OsnapzBG.ExtApp.AcColorSettingsEx2,
+                ByRef settingsEx3 As OsnapzBG.ExtApp.AcColorSettingsEx3) As <MarshalAs(UnmanagedType.U1)> Boolean
     End Function
 
 
