@@ -1,6 +1,4 @@
 Imports System.Runtime.InteropServices
-Imports Autodesk.AutoCAD.Runtime
-Imports Autodesk.AutoCAD.ApplicationServices
 
 
 Namespace ColorInterop

@@ -1,5 +1,3 @@
-Imports System.Math
-
 Namespace OsnapzBG
 Partial Public Class ExtApp
 
